@@ -125,9 +125,11 @@ Partial Public Class frmMain
                 Timer.Interval = strTMR
             Else
                 MsgBox("Must be higher than 0")
+                Exit Sub
             End If
         Else
             MsgBox("Must be a numeric")
+            Exit Sub
         End If
 
         If aReady(5) = 0 Then
@@ -165,6 +167,31 @@ Partial Public Class frmMain
         ' Stop enables this button again but clears the counter, so a click does nothing until all
         ' six settings are set again.
         If iReady >= 6 And bReady Then
+            ' The record table lives in the configured database, while clan data is always read
+            ' from ClanDB.
+            connectionString = (New SqlConnectionStringBuilder With {.DataSource = strSQL, .UserID = strUSR, .Password = strPW, .InitialCatalog = strDB}).ConnectionString
+
+            objConn = New SqlConnection(connectionString)
+            objConn3 = New SqlConnection(connectionString)
+
+            'clan database
+            connectionString = (New SqlConnectionStringBuilder With {.DataSource = strSQL, .UserID = strUSR, .Password = strPW, .InitialCatalog = "ClanDB"}).ConnectionString
+            objConn2 = New SqlConnection(connectionString)
+
+            ' Nothing is started or locked until all three are open; a failure closes those
+            ' already open and says why.
+            Try
+                objConn.Open()
+                objConn2.Open()
+                objConn3.Open()
+            Catch ex As Exception
+                objConn.Close()
+                objConn2.Close()
+                objConn3.Close()
+                MsgBox(ex.Message)
+                Exit Sub
+            End Try
+
             Timer.Enabled = True
             btnFennotiaA.Enabled = False
 
@@ -178,21 +205,6 @@ Partial Public Class frmMain
 
             lstErrorLog.Items.Clear()
             lstErrorLog2.Items.Clear()
-
-            ' The record table lives in the configured database, while clan data is always read
-            ' from ClanDB.
-            connectionString = "server='" & strSQL & "'; user id='" & strUSR & "'; password='" & strPW & "'; database='" & strDB & "'"
-
-            objConn = New SqlConnection(connectionString)
-            objConn3 = New SqlConnection(connectionString)
-
-            'clan database
-            connectionString = "server='" & strSQL & "'; user id='" & strUSR & "'; password='" & strPW & "'; database='ClanDB'"
-            objConn2 = New SqlConnection(connectionString)
-
-            objConn.Open()
-            objConn2.Open()
-            objConn3.Open()
 
             lblStatus.Text = "Activated"
         End If
@@ -215,65 +227,71 @@ Partial Public Class frmMain
             objCommand = New SqlCommand(strQuery, objConn)
             objReader = objCommand.ExecuteReader()
 
-            While objReader.Read()
-                'this is the return value from -1.total,0.char,1.time,2.point,3.success
-                strCharName = objReader.Item(0)
+            Try
+                While objReader.Read()
+                    'this is the return value from -1.total,0.char,1.time,2.point,3.success
+                    strCharName = objReader.Item(0)
 
-                iServerTime = objReader.Item(1)
-                iTotalPoint = objReader.Item(2)
-                iSuccessUser = objReader.Item(3)
+                    iServerTime = objReader.Item(1)
+                    iTotalPoint = objReader.Item(2)
+                    iSuccessUser = objReader.Item(3)
 
-                ' A record is looked at only if it has points or enough surviving users.
-                If iTotalPoint > 0 Or iSuccessUser >= CInt(strTXTPNUMOLD) Then
+                    ' A record is looked at only if it has points or enough surviving users.
+                    If iTotalPoint > 0 Or iSuccessUser >= CInt(strTXTPNUMOLD) Then
 
-                    ' An empty name means the character has no clan row, and the record is
-                    ' skipped.
-                    strClanName = GetClan(strCharName)
+                        ' An empty name means the character has no clan row, and the record is
+                        ' skipped.
+                        strClanName = GetClan(strCharName)
 
-                    If strClanName <> "" Then
-                        ' Starts at 1 to count the character of the outer record itself.
-                        iPNum = 1
-                        iTPoint = GetClanPoint(strClanName)
+                        If strClanName <> "" Then
+                            ' Starts at 1 to count the character of the outer record itself.
+                            iPNum = 1
+                            iTPoint = GetClanPoint(strClanName)
 
-                        ' Rows with the same ServerTime, TotalPoint and SuccessUser are taken as
-                        ' the same round as the record being checked.
-                        strQuery = "SELECT CharName, Point FROM " & strTBL & " WHERE ServerTime='" & iServerTime & "' AND TotalPoint='" & iTotalPoint & "' AND SuccessUser='" & iSuccessUser & "'"
+                            ' Rows with the same ServerTime, TotalPoint and SuccessUser are taken as
+                            ' the same round as the record being checked.
+                            strQuery = "SELECT CharName, Point FROM " & strTBL & " WHERE ServerTime='" & iServerTime & "' AND TotalPoint='" & iTotalPoint & "' AND SuccessUser='" & iSuccessUser & "'"
 
-                        objCommand3 = New SqlCommand(strQuery, objConn3)
+                            objCommand3 = New SqlCommand(strQuery, objConn3)
 
-                        objReader3 = objCommand3.ExecuteReader()
-                        While objReader3.Read()
-                            strCheckClanName = objReader3.Item(0)
-                            iPPoint = objReader3.Item(1)
-                            'Check if user is still in the server
-                            If iPPoint > 0 Then
-                                'Check if its the user who is on the killer list
-                                If strCheckClanName <> strCharName Then
-                                    'Verify if its from the same clan
-                                    If GetClan(strCheckClanName) = strClanName Then
-                                        iPNum += 1
-                                    Else
-                                        ' Points of survivors from other clans are taken off the
-                                        ' total. Example: total 500, a clanmate with 200 and an
-                                        ' outsider with 100 give iPNum 2 and total 400.
-                                        iTotalPoint -= iPPoint
+                            objReader3 = objCommand3.ExecuteReader()
+                            Try
+                                While objReader3.Read()
+                                    strCheckClanName = objReader3.Item(0)
+                                    iPPoint = objReader3.Item(1)
+                                    'Check if user is still in the server
+                                    If iPPoint > 0 Then
+                                        'Check if its the user who is on the killer list
+                                        If strCheckClanName <> strCharName Then
+                                            'Verify if its from the same clan
+                                            If GetClan(strCheckClanName) = strClanName Then
+                                                iPNum += 1
+                                            Else
+                                                ' Points of survivors from other clans are taken off the
+                                                ' total. Example: total 500, a clanmate with 200 and an
+                                                ' outsider with 100 give iPNum 2 and total 400.
+                                                iTotalPoint -= iPPoint
+                                            End If
+                                        End If
                                     End If
-                                End If
-                            End If
-                        End While
-                        objReader3.Close()
+                                End While
+                            Finally
+                                objReader3.Close()
+                            End Try
 
-                        'Got to be more strict on saving atm
-                        If iPNum >= CInt(strTXTPNUMOLD) And iTotalPoint > iTPoint Then
-                            lstErrorLog.Items.Add("SaveData: " & strClanName & "(tPNum:" & iPNum & " & tTPoint:" & iTotalPoint & ")")
-                            Call ClanInsertClanScore(strClanName, iTotalPoint)
-                        Else
-                            lstErrorLog2.Items.Add("NoSaveData: " & strClanName & "(tPNum:" & iPNum & " & tTPoint:" & iTotalPoint & ")")
+                            'Got to be more strict on saving atm
+                            If iPNum >= CInt(strTXTPNUMOLD) And iTotalPoint > iTPoint Then
+                                lstErrorLog.Items.Add("SaveData: " & strClanName & "(tPNum:" & iPNum & " & tTPoint:" & iTotalPoint & ")")
+                                Call ClanInsertClanScore(strClanName, iTotalPoint)
+                            Else
+                                lstErrorLog2.Items.Add("NoSaveData: " & strClanName & "(tPNum:" & iPNum & " & tTPoint:" & iTotalPoint & ")")
+                            End If
                         End If
                     End If
-                End If
-            End While
-            objReader.Close()
+                End While
+            Finally
+                objReader.Close()
+            End Try
         End If
     End Sub
 
@@ -291,12 +309,15 @@ Partial Public Class frmMain
         objCommand2 = New SqlCommand(strQuery, objConn2)
         objCommand2.Parameters.AddWithValue("@ChName", strCharName)
         objReader2 = objCommand2.ExecuteReader()
-        If objReader2.Read() Then
-            GetClan = objReader2.GetString(0)
-        Else
-            GetClan = ""
-        End If
-        objReader2.Close()
+        Try
+            If objReader2.Read() Then
+                GetClan = objReader2.GetString(0)
+            Else
+                GetClan = ""
+            End If
+        Finally
+            objReader2.Close()
+        End Try
     End Function
 
     Private Function GetClanPoint(ByRef strClanName As String) As Integer
@@ -304,14 +325,17 @@ Partial Public Class frmMain
         objCommand2 = New SqlCommand(strQuery, objConn2)
         objCommand2.Parameters.AddWithValue("@ClanName", strClanName)
         objReader2 = objCommand2.ExecuteReader()
-        If objReader2.Read() Then
-            GetClanPoint = objReader2.GetInt32(0)
-        Else
-            ' With no clan row the stored score counts as 0, so any positive total passes the
-            ' comparison in the timer.
-            GetClanPoint = 0
-        End If
-        objReader2.Close()
+        Try
+            If objReader2.Read() Then
+                GetClanPoint = objReader2.GetInt32(0)
+            Else
+                ' With no clan row the stored score counts as 0, so any positive total passes the
+                ' comparison in the timer.
+                GetClanPoint = 0
+            End If
+        Finally
+            objReader2.Close()
+        End Try
     End Function
 
     Private Sub frmMain_Closed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Closed
@@ -328,6 +352,9 @@ Partial Public Class frmMain
         btnStop.Enabled = False
         btnFennotiaA.Enabled = True
         Timer.Enabled = False
+        objConn.Close()
+        objConn2.Close()
+        objConn3.Close()
 
         lblStatus.Text = "Stopped service..."
         lblTMR.Text = "0"
@@ -379,6 +406,8 @@ Partial Public Class frmMain
             Dim iSoDClanMoneyNew As String
             Do
                 iSoDClanMoneyNew = InputBox("Currently the SoD Owning Clan (" & iSoDClanOwnName & ") has " & iSoDClanMoney & " Clan Money." & Chr(13) & Chr(10) & "How much Clan Money do you want to ADD?", "SoD Clan Money", "0")
+                ' Cancel gives an empty answer and adds nothing.
+                If iSoDClanMoneyNew = "" Then Exit Sub
             Loop Until IsNumeric(iSoDClanMoneyNew)
             iSoDClanOwn = CInt(iSoDClanMoneyNew)
             ' The entered amount is added to the current money: 1000 held plus 250 entered writes
@@ -407,10 +436,13 @@ Partial Public Class frmMain
             objCommand2 = New SqlCommand(strQuery, objConn2)
             objCommand2.Parameters.AddWithValue("@ClanName", If(strClanName, ""))
             objReader2 = objCommand2.ExecuteReader()
-            If objReader2.Read() Then
-                GetSoDClanMoney = objReader2.Item(0)
-            End If
-            objReader2.Close()
+            Try
+                If objReader2.Read() Then
+                    GetSoDClanMoney = objReader2.Item(0)
+                End If
+            Finally
+                objReader2.Close()
+            End Try
         End If
     End Function
 
@@ -420,10 +452,13 @@ Partial Public Class frmMain
             strQuery = "SELECT ClanName FROM CL ORDER BY Cpoint DESC"
             objCommand2 = New SqlCommand(strQuery, objConn2)
             objReader2 = objCommand2.ExecuteReader()
-            If objReader2.Read() Then
-                GetSoDClan = objReader2.Item(0)
-            End If
-            objReader2.Close()
+            Try
+                If objReader2.Read() Then
+                    GetSoDClan = objReader2.Item(0)
+                End If
+            Finally
+                objReader2.Close()
+            End Try
         End If
     End Function
 End Class

@@ -18,13 +18,29 @@ Public Class DatabaseTests
 
     <Fact>
     Public Sub ActivateAndTickSaveTheWinningClanTotal()
-        Dim form As frmMain = Activated("1")
+        ' Nothing listens on port 1: the failed Activate says why and leaves the
+        ' timer off and the settings open.
+        Dim form As frmMain = OpenForm()
+        form.txtSQL.Text = "127.0.0.1,1"
+        form.txtTMR.Text = "1"
+        SetAll(form)
+        Assert.Single(Answering(AddressOf form.btnFennotiaA.PerformClick))
+        Assert.False(form.Timer.Enabled)
+        Assert.True(form.btnSQL.Enabled)
+
+        ' Bob's missing Point fails the first tick; the next tick, with it back, works again.
+        Query("SOD2DB", "UPDATE SOD2RecByFennotia SET Point=NULL WHERE CharName='Bob'")
+        form.txtSQL.Text = "127.0.0.1," & Port
+        form.btnSQL.PerformClick()
+        form.btnFennotiaA.PerformClick()
         Assert.Equal("Activated", form.lblStatus.Text)
         Assert.False(form.btnSQL.Enabled)
         Assert.True(form.btnStop.Enabled)
 
         PumpUntil(Function() form.lblTMR.Text = "1")
-        Assert.Equal("1", form.lblTMR.Text)
+        Query("SOD2DB", "UPDATE SOD2RecByFennotia SET Point=200 WHERE CharName='Bob'")
+        PumpUntil(Function() form.lblTMR.Text = "2")
+        Assert.Equal("2", form.lblTMR.Text)
         ' Alice's record: two of Red survived and Eve's 100 points are taken off 500.
         Assert.Equal({"SaveData: Red(tPNum:2 & tTPoint:400)"}, form.lstErrorLog.Items.Cast(Of String)())
         ' Bob's total no longer beats Red's new 400; Blue and Green have too few survivors.
