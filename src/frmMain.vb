@@ -119,7 +119,8 @@ Partial Public Class frmMain
 		Dim strTXTTMR As String = txtTMR.Text
 
         If IsNumeric(strTXTTMR) Then
-            If strTXTTMR > 0 Then
+            ' Whole seconds are used, so 0.4 counts as 0.
+            If CInt(strTXTTMR) > 0 Then
                 ' Seconds are turned into milliseconds: 10 becomes 10000.
                 strTMR = CInt(strTXTTMR) * 1000
                 Timer.Interval = strTMR

@@ -22,7 +22,7 @@ Public Class FormTests
 
         form.txtTMR.Text = "abc"
         Assert.Equal({"Must be a numeric"}, Answering(AddressOf form.btnTMR.PerformClick))
-        form.txtTMR.Text = "0"
+        form.txtTMR.Text = "0.4"
         Assert.Equal({"Must be higher than 0"}, Answering(AddressOf form.btnTMR.PerformClick))
         form.txtTMR.Text = "3"
         Assert.Empty(Answering(AddressOf form.btnTMR.PerformClick))
