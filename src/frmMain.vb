@@ -220,8 +220,8 @@ Partial Public Class frmMain
             ' Counts ticks since activation; Stop puts it back to 0.
             lblTMR.Text = CInt(lblTMR.Text) + 1
 
-            Dim strCharName, strClanName, strCheckClanName As String
-            Dim iServerTime, iTotalPoint, iSuccessUser, iTPoint, iPPoint, iPNum As Integer
+            Dim strCharName, strClanName, strCheckCharName As String
+            Dim iServerTime, iTotalPoint, iSuccessUser, iClanPoint, iPPoint, iPNum As Integer
 
             strQuery = "SELECT CharName, ServerTime, TotalPoint, SuccessUser FROM " & strTBL
 
@@ -247,7 +247,7 @@ Partial Public Class frmMain
                         If strClanName <> "" Then
                             ' Starts at 1 to count the character of the outer record itself.
                             iPNum = 1
-                            iTPoint = GetClanPoint(strClanName)
+                            iClanPoint = GetClanPoint(strClanName)
 
                             ' Rows with the same ServerTime, TotalPoint and SuccessUser are taken as
                             ' the same round as the record being checked.
@@ -258,14 +258,14 @@ Partial Public Class frmMain
                             objReader3 = objCommand3.ExecuteReader()
                             Try
                                 While objReader3.Read()
-                                    strCheckClanName = objReader3.Item(0)
+                                    strCheckCharName = objReader3.Item(0)
                                     iPPoint = objReader3.Item(1)
                                     'Check if user is still in the server
                                     If iPPoint > 0 Then
                                         'Check if its the user who is on the killer list
-                                        If strCheckClanName <> strCharName Then
+                                        If strCheckCharName <> strCharName Then
                                             'Verify if its from the same clan
-                                            If GetClan(strCheckClanName) = strClanName Then
+                                            If GetClan(strCheckCharName) = strClanName Then
                                                 iPNum += 1
                                             Else
                                                 ' Points of survivors from other clans are taken off the
@@ -281,7 +281,7 @@ Partial Public Class frmMain
                             End Try
 
                             'Got to be more strict on saving atm
-                            If iPNum >= CInt(strTXTPNUMOLD) And iTotalPoint > iTPoint Then
+                            If iPNum >= CInt(strTXTPNUMOLD) And iTotalPoint > iClanPoint Then
                                 lstErrorLog.Items.Add("SaveData: " & strClanName & "(tPNum:" & iPNum & " & tTPoint:" & iTotalPoint & ")")
                                 Call ClanInsertClanScore(strClanName, iTotalPoint)
                             Else
@@ -393,37 +393,37 @@ Partial Public Class frmMain
         ' Works only while the timer runs, since the ClanDB connection is open only then.
         If Timer.Enabled Then
             Dim iSoDClanMoney As Long
-            Dim iSoDClanOwn As Long
+            Dim iSoDClanMoneyNew As Long
 
-            Dim iSoDClanOwnName As String = GetSoDClan()
-            Dim iSoDClanMoneyCStr As String = GetSoDClanMoney(iSoDClanOwnName)
+            Dim strSoDClanName As String = GetSoDClan()
+            Dim strSoDClanMoney As String = GetSoDClanMoney(strSoDClanName)
             ' A missing or non-numeric amount counts as 0.
-            If IsNumeric(iSoDClanMoneyCStr) Then
-                iSoDClanMoney = CInt(iSoDClanMoneyCStr)
+            If IsNumeric(strSoDClanMoney) Then
+                iSoDClanMoney = CInt(strSoDClanMoney)
             Else
                 iSoDClanMoney = 0
             End If
 
-            Dim iSoDClanMoneyNew As String
+            Dim strSoDClanMoneyAdd As String
             Do
-                iSoDClanMoneyNew = InputBox("Currently the SoD Owning Clan (" & iSoDClanOwnName & ") has " & iSoDClanMoney & " Clan Money." & Chr(13) & Chr(10) & "How much Clan Money do you want to ADD?", "SoD Clan Money", "0")
+                strSoDClanMoneyAdd = InputBox("Currently the SoD Owning Clan (" & strSoDClanName & ") has " & iSoDClanMoney & " Clan Money." & vbCrLf & "How much Clan Money do you want to ADD?", "SoD Clan Money", "0")
                 ' Cancel gives an empty answer and adds nothing.
-                If iSoDClanMoneyNew = "" Then Exit Sub
-            Loop Until IsNumeric(iSoDClanMoneyNew)
-            iSoDClanOwn = CInt(iSoDClanMoneyNew)
+                If strSoDClanMoneyAdd = "" Then Exit Sub
+            Loop Until IsNumeric(strSoDClanMoneyAdd)
+            iSoDClanMoneyNew = CInt(strSoDClanMoneyAdd)
             ' The entered amount is added to the current money: 1000 held plus 250 entered writes
             ' 1250.
-            iSoDClanOwn = iSoDClanMoney + iSoDClanOwn
+            iSoDClanMoneyNew = iSoDClanMoney + iSoDClanMoneyNew
 
-            Call SetSoDClanMoney(iSoDClanOwnName, iSoDClanOwn)
+            Call SetSoDClanMoney(strSoDClanName, iSoDClanMoneyNew)
 
-            MsgBox("New Clan Money for " & iSoDClanOwnName & " is " & iSoDClanOwn, vbOKOnly & vbInformation, "New Clan Money")
+            MsgBox("New Clan Money for " & strSoDClanName & " is " & iSoDClanMoneyNew, vbOKOnly Or vbInformation, "New Clan Money")
         End If
     End Sub
 
-    Private Sub SetSoDClanMoney(ByRef strClanName As String, ByRef iTotalPoint As Integer)
+    Private Sub SetSoDClanMoney(ByRef strClanName As String, ByRef iClanMoney As Integer)
         If Timer.Enabled Then
-            strQuery = "UPDATE CL SET ClanMoney='" & iTotalPoint & "' WHERE ClanName=@ClanName"
+            strQuery = "UPDATE CL SET ClanMoney='" & iClanMoney & "' WHERE ClanName=@ClanName"
             objCommand2 = New SqlCommand(strQuery, objConn2)
             objCommand2.Parameters.AddWithValue("@ClanName", If(strClanName, ""))
             objReader2 = objCommand2.ExecuteReader()
